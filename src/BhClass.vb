@@ -5,7 +5,7 @@ Imports System.Globalization
 
 Public Class BhClass
 
-    Dim fpSucheText As String = "Suche nach dem FIFA-" & My.Forms.n.fifaversion & " Pfad, einen Moment bitte..."
+    Dim fpSucheText As String = "Suche nach dem FIFA-" & My.Forms.Main.fifaversion & " Pfad, einen Moment bitte..."
     Public fifapfad, FifaCommonPath As String
     Dim bigTempOrdner, laufwerk, sprachOrdner As String
 
@@ -697,7 +697,7 @@ fertig:
             fifapfad = shell.BrowseForFolder(fpSucheText)
 
         Catch ex As Exception
-            fpSucheText = "Bitte wählen Sie den FIFA-" & My.Forms.n.fifaversion & " Dateistamm aus"
+            fpSucheText = "Bitte wählen Sie den FIFA-" & My.Forms.Main.fifaversion & " Dateistamm aus"
             shell = CreateObject("Shell.Application")
 
             fifapfad = shell.BrowseForFolder(fpSucheText)

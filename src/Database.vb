@@ -200,7 +200,7 @@ Public Class Database
             Next
             tabellennummer += 1
         Next
-        MainForm.doafterloading()
+        My.Forms.Main.doafterloading()
     End Sub
 
     Public Sub sortdbtables()
@@ -261,8 +261,8 @@ Public Class Database
         tabanzahl = HexToInt(fifadb(tabellentest))
         Dim dbbytes As Long = CLng(Me.fifadbar.Length) * 4
         If Not CountFits(tabanzahl, 8, dbbytes) Then Throw New System.IO.InvalidDataException()
-        MainForm.progressbarmaximum = tabanzahl
-        MainForm.dobeforeloading()
+        My.Forms.Main.progressbarmaximum = tabanzahl
+        My.Forms.Main.dobeforeloading()
         ReDim Me.tbsettings(tabanzahl)
         ReDim Me.sortorder(tabanzahl)
         For a = 0 To tabanzahl - 1
@@ -612,7 +612,7 @@ Public Class Database
 
                 m = m + (eintragsbits + 1) + addlength
             Next
-            MainForm.progressbartext = "DB Table: " & element
+            My.Forms.Main.progressbartext = "DB Table: " & element
         Next
         xmltabellennamenlesen()
     End Sub
@@ -647,8 +647,8 @@ Public Class Database
             s.Close()
             Throw New System.IO.InvalidDataException()
         End If
-        MainForm.progressbarmaximum = Me.tabanzahl
-        MainForm.dobeforeloading()
+        My.Forms.Main.progressbarmaximum = Me.tabanzahl
+        My.Forms.Main.dobeforeloading()
         ReDim Me.tbsettings(Me.tabanzahl)
         ReDim Me.sortorder(Me.tabanzahl)
         For a = 0 To tabanzahl - 1
@@ -691,7 +691,7 @@ Public Class Database
             For c = 0 To Me.tbsettings(Me.sortorder(tbnr)).feldanzahl - 1
                 Me.tbsettings(Me.sortorder(tbnr)).sortorder(c) = c
             Next
-            MainForm.dowhileloading(tbnamebuffer)
+            My.Forms.Main.dowhileloading(tbnamebuffer)
             For feldnr = 0 To Me.tbsettings(Me.sortorder(tbnr)).feldanzahl - 1
                 Me.tbsettings(Me.sortorder(tbnr)).fields(Me.tbsettings(Me.sortorder(tbnr)).sortorder(feldnr)) = New DbColumn
                 ReDim Me.tbsettings(Me.sortorder(tbnr)).fields(Me.tbsettings(Me.sortorder(tbnr)).sortorder(feldnr)).inhalt(Me.tbsettings(Me.sortorder(tbnr)).inhaltanzahl)
@@ -988,10 +988,10 @@ Public Class Database
             My.Computer.FileSystem.RenameFile(Me.filename, Me.filename & ".old")
         Catch
         End Try
-        MainForm.progressbarmaximum = Me.tabanzahl
-        MainForm.dobeforesaving()
+        My.Forms.Main.progressbarmaximum = Me.tabanzahl
+        My.Forms.Main.dobeforesaving()
         writefifadbfromstructure()
-        MainForm.doaftersaving()
+        My.Forms.Main.doaftersaving()
     End Sub
 
     Public Sub writefifadbfromstructure()
@@ -1013,7 +1013,7 @@ Public Class Database
         br.Write(Convert.ToInt32(0))
         Dim tabndbstart As Long = br.BaseStream.Position
         For f = 0 To Me.tabanzahl - 1
-            MainForm.dowhilesaving(Me.tbsettings(f).name)
+            My.Forms.Main.dowhilesaving(Me.tbsettings(f).name)
             Me.tbsettings(f).startadresse = br.BaseStream.Position - tabndbstart
             Me.tbsettings(f).save(br, f, Me)
         Next
@@ -1087,7 +1087,7 @@ Public Class Database
         fs.Write(crcbytes, 0, 4)
         Return crc32int1b
     End Function
-    Public Sub addentry(ByVal entry, ByVal tabindex As Integer, ByVal fieldindex As Integer, ByVal entryindex As Integer)
+    Public Sub addentry(ByVal entry As Object, ByVal tabindex As Integer, ByVal fieldindex As Integer, ByVal entryindex As Integer)
         Dim b As Integer
         Me.tbsettings(Me.sortorder(tabindex)).tableChanged = True
         If Not Me.tbsettings(Me.sortorder(tabindex)).fields(Me.tbsettings(Me.sortorder(tabindex)).sortorder(fieldindex)).rangelow = 0 Then
@@ -1110,7 +1110,7 @@ Public Class Database
 
     End Sub
 
-    Public Sub addentry(ByVal entry, ByVal tabname As String, ByVal fieldname As String, ByVal entryindex As Integer)
+    Public Sub addentry(ByVal entry As Object, ByVal tabname As String, ByVal fieldname As String, ByVal entryindex As Integer)
     End Sub
 
     Public Sub deleterow(ByVal tabindex As Integer, ByVal rowindex As Integer)
@@ -1202,7 +1202,7 @@ Public Class Database
         End Select
     End Function
 
-    Public Function getindexfromentry(ByVal tabid As Integer, ByVal fieldid As Integer, ByVal entry) As Integer
+    Public Function getindexfromentry(ByVal tabid As Integer, ByVal fieldid As Integer, ByVal entry As Object) As Integer
         Dim index As Integer = -1
         Dim found As Boolean = False
         For index = 0 To Me.tbsettings(Me.sortorder(tabid)).inhaltanzahl - 1
