@@ -141,7 +141,7 @@ Public Class Database
 
         XmlDoc = New XmlDocument
         XmlDoc.Load(xmlfile)
-        For Each root In XmlDoc.SelectNodes("DatabaseImport")
+        For Each root In XmlDoc.SelectNodes("//DatabaseImport")
             Try
                 InnerText = root.Attributes("Name").Value
             Catch

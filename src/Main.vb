@@ -427,7 +427,7 @@ Public Class Main
         ReDim team1contenttext(fifadb.tbsettings(fifadb.sortorder(tbspielerid)).inhaltanzahl + 1)
         ReDim ids(fifadb.tbsettings(fifadb.sortorder(tbspielerid)).inhaltanzahl + 1)
         team1contenttext(0) = "Keine Anfangself"
-        ids(0) = CInt("Empty")
+        ids(0) = 0
 
         For i As Integer = 0 To fifadb.tbsettings(fifadb.sortorder(tbspielerid)).inhaltanzahl - 1
             team1contenttext(i + 1) = fifadb.getelement(tbspielerid, fldltrikotnr, i)
