@@ -687,8 +687,8 @@ Public Class Main
                     contenttextList(counter)(1) += " " + firstname
                 End If
                 contenttextList(counter)(2) = temp4.ToString
-                ' Slot 3 holds the Lizenz row count rather than a player key, and slot 4 is empty.
-                contenttextList(counter)(3) = fifadb.tbsettings(fifadb.sortorder(tblizenz)).inhaltanzahl
+                ' A free agent has no Lizenz row, so slot 3 holds no player key and slot 4 is empty.
+                contenttextList(counter)(3) = ""
                 contenttextList(counter)(4) = ""
                 contenttextList(counter)(5) = trikotnr.ToString
                 counter = counter + 1
@@ -950,7 +950,7 @@ Public Class Main
 
                 End If
             End If
-            emptylist(playerlist1, team1dropdown)
+            If team1dropdown.SelectedIndex = 0 Then Emptylist2(playerlist1, team1dropdown) Else emptylist(playerlist1, team1dropdown)
             emptylist(playerlist2, team2dropdown)
         Catch
             'do nothing
@@ -1146,7 +1146,7 @@ Public Class Main
 
                 End If
             End If
-            emptylist(playerlist2, team2dropdown)
+            If team2dropdown.SelectedIndex = 0 Then Emptylist2(playerlist2, team2dropdown) Else emptylist(playerlist2, team2dropdown)
             emptylist(playerlist1, team1dropdown)
         Catch
             'do nothing

@@ -12,7 +12,7 @@ Public Class GameFolder
     Public ReadOnly WorkDir As String
 
     Public Class Field
-        Public Index, TypeId, Bits, RangeLow As Integer
+        Public Index, TypeId, Bits As Integer
         Public Col As String
         Public StartBit As Integer
     End Class
@@ -24,9 +24,9 @@ Public Class GameFolder
         Public Rows As New List(Of Object())
         Public RecordSize As Integer
 
-        Public Function Add(index As Integer, col As String, typeId As Integer, bits As Integer, Optional rangeLow As Integer = 0) As Table
+        Public Function Add(index As Integer, col As String, typeId As Integer, bits As Integer) As Table
             Dim start As Integer = If(Fields.Count = 0, 0, Fields.Last.StartBit + Fields.Last.Bits)
-            Fields.Add(New Field With {.Index = index, .Col = col, .TypeId = typeId, .Bits = bits, .StartBit = start, .RangeLow = rangeLow})
+            Fields.Add(New Field With {.Index = index, .Col = col, .TypeId = typeId, .Bits = bits, .StartBit = start})
             RecordSize = ((start + bits + 31) \ 32) * 4
             Return Me
         End Function
@@ -49,7 +49,7 @@ Public Class GameFolder
         players.Name = "Teams" : players.FieldCount = 90
         players.Add(77, "Stadien", 3, 16).Add(32, "fldtliederid", 3, 16).Add(49, "TSTADIONID", 3, 16).Add(41, "Tliga_ID", 3, 8).Add(89, "Ttrainer_ID", 3, 16)
         lizenz.Name = "Lizenz" : lizenz.FieldCount = 5
-        lizenz.Add(0, "Lereignis", 3, 8).Add(1, "Lminute", 3, 8, -2).Add(2, "Lspieler_ID", 3, 16).Add(3, "Lteam_ID", 3, 16).Add(4, "Laktion", 3, 16)
+        lizenz.Add(0, "Lereignis", 3, 8).Add(1, "Lminute", 3, 8).Add(2, "Lspieler_ID", 3, 16).Add(3, "Lteam_ID", 3, 16).Add(4, "Laktion", 3, 16)
         teams.Name = "Spieler" : teams.FieldCount = 37
         teams.Add(21, "ID", 3, 16).Add(36, "LTrikotnr", 13, 32)
         teams.Rows.Add({2, "Zeta United"})
@@ -103,7 +103,7 @@ Public Class GameFolder
                     Dim bytes() As Byte = Encoding.UTF8.GetBytes(CStr(t.Rows(r)(f)))
                     text.WriteByte(CByte(bytes.Length)) : text.Write(bytes, 0, bytes.Length)
                 Else
-                    Dim value As Integer = CInt(t.Rows(r)(f)) - fd.RangeLow
+                    Dim value As Integer = CInt(t.Rows(r)(f))
                     For b As Integer = 0 To fd.Bits - 1
                         If (value >> b And 1) = 1 Then records(at + b \ 8) = records(at + b \ 8) Or CByte(1 << (b Mod 8))
                     Next
@@ -128,7 +128,7 @@ Public Class GameFolder
         For Each t As Table In Tables
             x.AppendFormat("<DatabaseImport Name=""{0}"" Code=""{1}""><Fields>", t.Name, t.Code)
             For Each fd As Field In t.Fields
-                x.AppendFormat("<Field Col=""{0}"" Code=""f{1:000}"" Hidden=""False"" Type=""int"" RangeLow=""{2}"" RangeHigh=""65535"" />", fd.Col, fd.Index, fd.RangeLow)
+                x.AppendFormat("<Field Col=""{0}"" Code=""f{1:000}"" Hidden=""False"" Type=""int"" RangeLow=""0"" RangeHigh=""65535"" />", fd.Col, fd.Index)
             Next
             x.Append("</Fields></DatabaseImport>")
         Next
