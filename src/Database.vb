@@ -17,7 +17,7 @@ Public Class Database
     Public Function HexToInt(ByVal x As String) As Integer
         Try
             If (x.Length < 2) Then x = "0" & x Else If Not x.Substring(0, 2) = "0x" Then x = "0x" & x
-            Return CInt(x)
+            Return Convert.ToInt32(x, 16)
         Catch
             Return 0
         End Try
@@ -858,7 +858,7 @@ Public Class Database
                 reader.BaseStream.Position = tabnamenposition
                 reader.ReadUInt32()
                 nexttabtablestartpositionzähler = reader.ReadUInt32() + (mainenty - 4)
-                If tbnr = Me.tabanzahl - 1 Then nexttabtablestartpositionzähler = savepos - 4
+                If tbnr = Me.tabanzahl - 1 Then nexttabtablestartpositionzähler = s.Length - 4
                 reader.BaseStream.Position = mainenty + Me.tbsettings(Me.sortorder(tbnr)).startadresse
                 ReDim Me.tbsettings(Me.sortorder(tbnr)).saveCompleteTable(((nexttabtablestartpositionzähler - reader.BaseStream.Position) / 4))
                 Dim a0 As Integer = 0
@@ -985,7 +985,7 @@ Public Class Database
     Public Sub savedb()
         If Not Dir(Me.filename & ".old") = "" Then Kill(Me.filename & ".old")
         Try
-            My.Computer.FileSystem.RenameFile(Me.filename, Me.filename & ".old")
+            Rename(Me.filename, Me.filename & ".old")
         Catch
         End Try
         My.Forms.Main.progressbarmaximum = Me.tabanzahl
@@ -1032,10 +1032,10 @@ Public Class Database
     End Sub
     Public Function WriteAllCrcs() As Boolean
         Dim x As Integer
-        Dim schreibadresse_tab As Long = HexToInt("0x0a") + 4
+        Dim schreibadresse_tab As Long = HexToInt("0x10") + 4
         Dim tabstartadr As Long = (schreibadresse_tab) + 4 + (Me.tabanzahl * 8)
         Dim addlength As Long = 0
-        If Not System.IO.File.Exists(filename) Then
+        If Dir(filename) = "" Then
             Return False
         End If
         Dim fs As New System.IO.FileStream(filename, IO.FileMode.Open, IO.FileAccess.ReadWrite, IO.FileShare.None)

@@ -212,7 +212,7 @@ Public Class DbTab
                     ' Bits go least significant first from this bit, e.g. startwert 13 with
                     ' depthid 5 fills byte 1 bits 5-7, then byte 2 bits 0-1.
                     Dim b As Integer = fields(m).startwert Mod 8
-                    Dim m2 As Integer = CType(fields(m).inhalt(inhaltsnummer), Integer)
+                    Dim m2 As Integer = Val(fields(m).inhalt(inhaltsnummer))
                     crccounter += 1
                     For i As Integer = 0 To fields(m).depthid - 1
                         Dim bit As Integer = m2 And 1 << i
