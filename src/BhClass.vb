@@ -398,10 +398,10 @@ Public Class BhClass
             ident(7) = &H70
             Datei.Read(puffer, 0, 8)
             For zaehl As Byte = 0 To 7
-                If puffer(zaehl) <> ident(zaehl) Then GoTo fehler
+                If puffer(zaehl) <> ident(zaehl) Then Datei.Close() : GoTo fehler
             Next
             Datei.Read(puffer, 0, 8)
-            If GetInt(puffer, 0) > &H2 Then GoTo fehler
+            If GetInt(puffer, 0) > &H2 Then Datei.Close() : GoTo fehler
             Dim blockgröße As Integer = GetInt(puffer, 4)
             Datei.Read(puffer, 0, 8)
             Dim dataanzahl As Integer = GetInt(puffer, 0)
@@ -502,7 +502,7 @@ fehler:
     Private Sub appendDecompressed(ByVal sFrom As Stream, ByVal dto As String)
         sFrom.Position = 0
         Dim abloaden As FileStream
-        If Not File.Exists(dto) Then
+        If Dir(dto) = "" Then
             abloaden = File.Create(dto)
         Else
             abloaden = File.Open(dto, FileMode.Append)

@@ -1304,7 +1304,7 @@ Public Class Main
         RemoveWriteProtection(tempdirtext + "Big\" + bigname + ".big")
         RemoveWriteProtection(tempdirtext + "Big\" + bigname + ".bh")
 
-        Dim bighasherlist() As BhStatusfile = bighasher.getFilesFromBH(tempdirtext + "Big\" + bigname + ".big")
+        Dim bighasherlist() As BhStatusfile = bighasher.getFilesFromBH(tempdirtext + "Big\" + bigname + ".bh")
         Dim listofallbhfiles As New List(Of String)
         Dim bhexist As Boolean = False
         For i As Integer = 0 To bighasherlist.Length - 1
@@ -1323,9 +1323,11 @@ Public Class Main
 
         If Dir(bigfilelocation, FileAttribute.Normal) = "" Then
             bighasher.exportFileFromBig(tempdirtext + "Big\data.big", bigfilename, True)
+            Rename(bighasher.fifapfad + "\bigfilestmp\" + bigfilename, bigfilelocation)
         End If
         If Dir(tempdirtext + "Export\Game-Conig-fifa09.dat", FileAttribute.Normal) = "" Then
             bighasher.exportFileFromBig(tempdirtext + "Big\data.big", "Game-Conig-fifa09.dat", True)
+            Rename(bighasher.fifapfad + "\bigfilestmp\Game-Conig-fifa09.dat", tempdirtext + "Export\Game-Conig-fifa09.dat")
         End If
         ordnerexistent = True
     End Sub
