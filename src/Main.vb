@@ -789,6 +789,7 @@ Public Class Main
 
             team1nominatebutton.Enabled = True
             team1transferbutton.Enabled = True
+            team1jerseynumbersdropdown.Enabled = True
 
             If team2dropdown.SelectedIndex = 0 Then
                 team2nominatebutton.Enabled = False

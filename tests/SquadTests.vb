@@ -34,7 +34,7 @@ Public Class SquadTests
             Assert.False(form.team1transferbutton.Enabled OrElse form.team1nominatebutton.Enabled)
             form.team2dropdown.SelectedIndex = 1
             Assert.False(form.team1transferbutton.Enabled OrElse form.team1nominatebutton.Enabled OrElse form.team2transferbutton.Enabled OrElse form.team2nominatebutton.Enabled)
-            Assert.True(form.team1dismissbutton.Enabled AndAlso form.team2dismissbutton.Enabled)
+            Assert.True(form.team1dismissbutton.Enabled AndAlso form.team2dismissbutton.Enabled AndAlso form.team1jerseynumbersdropdown.Enabled)
         Finally
             form.Dispose()
         End Try
