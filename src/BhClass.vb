@@ -21,7 +21,7 @@ Public Class BhClass
 
         getfifapfad()
         Dim DiBhordner As New System.IO.DirectoryInfo(bigTempOrdner)
-        Dim Datein As System.IO.FileInfo() = DiBhordner.GetFiles
+        Dim Datein As System.IO.FileInfo() = If(DiBhordner.Exists, DiBhordner.GetFiles, New FileInfo() {})
         For Each Bigdatei As FileInfo In Datein
             If Bigdatei.Name.IndexOf(".bh", 0, Bigdatei.Name.Length) <> -1 And Bigdatei.Name.IndexOf(".tmp", 0, Bigdatei.Name.Length) <> -1 Then
                 RemoveWriteProtection(bigTempOrdner & "\" & Bigdatei.Name)
@@ -378,6 +378,7 @@ Public Class BhClass
     End Function
 
     Private Function decompressChunkzip(ByVal dateiname As String) As Boolean
+        Dim Datei As FileStream = Nothing
 
         Try
             If File.Exists(dateiname & ".ziptmp") Then
@@ -385,7 +386,7 @@ Public Class BhClass
             End If
 
 
-            Dim Datei As FileStream = File.Open(dateiname, FileMode.Open, FileAccess.Read, IO.FileShare.None)
+            Datei = File.Open(dateiname, FileMode.Open, FileAccess.Read, IO.FileShare.None)
             Dim puffer(8) As Byte
             Dim ident(7) As Byte
             ident(0) = &H63
@@ -411,7 +412,7 @@ Public Class BhClass
 
             Dim leseposition As Integer = Datei.Position
 
-            For block As Integer = 1 To dateiausgabegröße
+            For block As Integer = 1 To dataanzahl
                 Dim blockStream As New MemoryStream(blockgröße)
 
 
@@ -432,6 +433,7 @@ Public Class BhClass
 
             Datei.Close()
         Catch ex As Exception
+            If Not Datei Is Nothing Then Datei.Close()
             Return False
         End Try
 
@@ -510,10 +512,13 @@ fehler:
 
         End If
 
-        Using objDfStr As New DeflateStream(sFrom, CompressionMode.Decompress)
-            CopyStreamContents(objDfStr, abloaden)
-        End Using
-        abloaden.Close()
+        Try
+            Using objDfStr As New DeflateStream(sFrom, CompressionMode.Decompress)
+                CopyStreamContents(objDfStr, abloaden)
+            End Using
+        Finally
+            abloaden.Close()
+        End Try
     End Sub
 
 #End Region
@@ -694,13 +699,13 @@ fertig:
 
             shell = CreateObject("Shell.Application")
 
-            fifapfad = shell.BrowseForFolder(fpSucheText)
+            fifapfad = shell.BrowseForFolder(0, fpSucheText, 0).Self.Path
 
         Catch ex As Exception
             fpSucheText = "Bitte wählen Sie den FIFA-" & My.Forms.Main.fifaversion & " Dateistamm aus"
             shell = CreateObject("Shell.Application")
 
-            fifapfad = shell.BrowseForFolder(fpSucheText)
+            fifapfad = shell.BrowseForFolder(0, fpSucheText, 0).Self.Path
 
         End Try
         checkTmpOrdner()
@@ -721,7 +726,7 @@ fertig:
 
                 Dim shell As Object
                 shell = CreateObject("Shell.Application")
-                shell.BrowseForFolder(fpSucheText, fifapfad.Replace(".tmp", ""))
+                shell.BrowseForFolder(0, fpSucheText, 0, fifapfad.Replace(".tmp", ""))
                 fifapfad = fifapfad.Replace(".tmp", "")
             End If
         Catch

@@ -6,7 +6,9 @@ Imports System.Text
 ''' of two blocks, beside the config file and one more file; data.bh lists the hashes of all three.
 ''' </summary>
 Public Class RebuildTests
+    Implements IDisposable
     Private ReadOnly game As New GameFolder
+    Private form As Global.SolveRio.Main
     Private ReadOnly names As String() = {"database.bf", "Game-Conig-fifa09.dat", "other.dat"}
 
     Private Sub WriteArchive()
@@ -51,7 +53,7 @@ Public Class RebuildTests
         Dim blocks As Integer = (data.Length + 4095) \ 4096
         Dim ms As New MemoryStream, w As New BinaryWriter(ms)
         w.Write(Encoding.ASCII.GetBytes("chunkzip")) : w.Write(BigEndian(1)) : w.Write(BigEndian(4096))
-        w.Write(BigEndian(data.Length)) : w.Write(BigEndian(blocks)) : w.Write(New Byte(15) {})
+        w.Write(BigEndian(blocks)) : w.Write(BigEndian(data.Length)) : w.Write(New Byte(15) {})
         For i As Integer = 0 To blocks - 1
             Dim packed As New MemoryStream
             Using deflate As New DeflateStream(packed, CompressionMode.Compress)
@@ -66,41 +68,60 @@ Public Class RebuildTests
         Return ms.ToArray
     End Function
 
+    ''' <summary>Clicks Open with the game folder as the folder dialog's answer; returns the messages shown.</summary>
+    Private Function OpenRebuilding(withTempFolder As Boolean) As List(Of String)
+        If withTempFolder Then Directory.CreateDirectory(game.Local(GameFolder.GamePath & "\bigfilestmp"))
+        Environment.SetEnvironmentVariable("BROWSE_FOR_FOLDER", GameFolder.GamePath)
+        form = ShowMain()
+        Return Messages(Sub() form.opendbbutton.PerformClick())
+    End Function
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Environment.SetEnvironmentVariable("BROWSE_FOR_FOLDER", Nothing)
+        If form IsNot Nothing Then form.Dispose()
+    End Sub
+
+    Private Function BhHashes() As ULong()
+        Dim bh As Byte() = File.ReadAllBytes(game.Local(GameFolder.GamePath & "\Temp\Big\data.bh"))
+        Return Enumerable.Range(0, 3).Select(Function(i) BitConverter.ToUInt64(bh.Skip(28 + i * 20).Take(8).Reverse.ToArray, 0)).ToArray
+    End Function
+
     <Fact>
     Public Sub OpenRebuildsTheMissingDatabaseFromTheArchive()
         WriteArchive()
-        Directory.CreateDirectory(game.Local(GameFolder.GamePath & "\bigfilestmp"))
-        Environment.SetEnvironmentVariable("BROWSE_FOR_FOLDER", GameFolder.GamePath)
-        Dim form = ShowMain()
-        Try
-            Dim shown As List(Of String) = Messages(Sub() form.opendbbutton.PerformClick())
-            Assert.Equal(2, shown.Count)
-            Assert.StartsWith("The missing bigfile was successwillfy recreated!", shown(1))
-            Assert.Equal({"Keine Anfangself", "Alpha FC", "Zeta United"}, Items(form.team1dropdown))
-            Assert.Equal(game.DatabaseBytes, File.ReadAllBytes(game.Local(GameFolder.DatabasePath)))
-            Assert.Equal("config file", File.ReadAllText(game.Local(GameFolder.GamePath & "\Temp\Export\Game-Conig-fifa09.dat")))
-            Dim bh As Byte() = File.ReadAllBytes(game.Local(GameFolder.GamePath & "\Temp\Big\data.bh"))
-            Dim hashes As ULong() = Enumerable.Range(0, 3).Select(Function(i) BitConverter.ToUInt64(bh.Skip(28 + i * 20).Take(8).Reverse.ToArray, 0)).ToArray
-            Assert.Equal({0UL, 0UL, Hash("other.dat")}, hashes)
-        Finally
-            Environment.SetEnvironmentVariable("BROWSE_FOR_FOLDER", Nothing)
-            form.Dispose()
-        End Try
+        Dim shown As List(Of String) = OpenRebuilding(True)
+        Assert.Equal(2, shown.Count)
+        Assert.StartsWith("The missing bigfile was successwillfy recreated!", shown(1))
+        Assert.Equal({"Keine Anfangself", "Alpha FC", "Zeta United"}, Items(form.team1dropdown))
+        Assert.Equal(game.DatabaseBytes, File.ReadAllBytes(game.Local(GameFolder.DatabasePath)))
+        Assert.Equal("config file", File.ReadAllText(game.Local(GameFolder.GamePath & "\Temp\Export\Game-Conig-fifa09.dat")))
+        Assert.Equal({0UL, 0UL, Hash("other.dat")}, BhHashes())
     End Sub
 
+    ''' <summary>
+    ''' The program gets as far as rewriting the index. Under Mono it can't make the folder from a
+    ''' path with backslashes, so the export fails there.
+    ''' </summary>
     <Fact>
     Public Sub WithoutTheTempFolderTheRebuildFailsAndNothingOpens()
         WriteArchive()
-        Environment.SetEnvironmentVariable("BROWSE_FOR_FOLDER", GameFolder.GamePath)
-        Dim form = ShowMain()
-        Try
-            Dim shown As List(Of String) = Messages(Sub() form.opendbbutton.PerformClick())
-            Assert.StartsWith("Database could not be rebuild", shown.Last)
-            Assert.Empty(form.team1dropdown.Items)
-            Assert.False(form.team1dropdown.Enabled)
-        Finally
-            Environment.SetEnvironmentVariable("BROWSE_FOR_FOLDER", Nothing)
-            form.Dispose()
-        End Try
+        Assert.StartsWith("Database could not be rebuild", OpenRebuilding(False).Last)
+        Assert.Empty(form.team1dropdown.Items)
+        Assert.False(form.team1dropdown.Enabled)
+        Assert.Equal({0UL, 0UL, Hash("other.dat")}, BhHashes())
+    End Sub
+
+    <Fact>
+    Public Sub ACorruptBlockLeavesTheExportedFileUnpackedAndFree()
+        WriteArchive()
+        Dim big As String = game.Local(GameFolder.GamePath & "\Temp\Big\data.big")
+        Dim bytes As Byte() = File.ReadAllBytes(big)
+        ' The first block's deflate data starts 48 bytes into database.bf, the first file.
+        Dim first As Integer = 16 + names.Sum(Function(n) 9 + n.Length)
+        bytes(first + 48) = &HFF
+        File.WriteAllBytes(big, bytes)
+        OpenRebuilding(True)
+        Dim packed As Byte() = bytes.Skip(first).Take(bytes.Length - first - 21).ToArray
+        Assert.Equal(packed, File.ReadAllBytes(game.Local(GameFolder.DatabasePath)))
     End Sub
 End Class
