@@ -150,6 +150,7 @@ Public Class Database
                 shortname = root.Attributes("Code").Value
             Catch
             End Try
+            fieldnummer = -1
             For i As Integer = 0 To Me.tabanzahl - 1
                 If Me.tbsettings(Me.sortorder(i)).shortname = shortname Then
                     Me.tbsettings(Me.sortorder(i)).name = InnerText
@@ -157,6 +158,8 @@ Public Class Database
                     Exit For
                 End If
             Next
+            ' A description of a table that the file does not hold names nothing.
+            If fieldnummer = -1 Then Continue For
             For Each XmlChildNode In root.SelectNodes("Fields")
                 Dim feldnummer As Integer = 0
                 For Each xmlchildchildnode In XmlChildNode.SelectNodes("Field")
@@ -180,10 +183,12 @@ Public Class Database
                     Try
                         rangeHighcode = xmlchildchildnode.Attributes("RangeHigh").Value
                     Catch
+                        rangeHighcode = "0"
                     End Try
                     Try
                         rangeLowcode = xmlchildchildnode.Attributes("RangeLow").Value
                     Catch
+                        rangeLowcode = "0"
                     End Try
                     For i As Integer = 0 To Me.tbsettings(Me.sortorder(fieldnummer)).feldanzahl - 1
                         If Me.tbsettings(Me.sortorder(fieldnummer)).fields(Me.tbsettings(Me.sortorder(fieldnummer)).sortorder(i)).shortname = fieldcode Then
@@ -807,9 +812,8 @@ Public Class Database
                         If Not CInt(Me.tbsettings(Me.sortorder(tbnr)).fields(Me.tbsettings(Me.sortorder(tbnr)).sortorder(c_feld)).inhalt(zähl)) = -1 Then
                             reader.BaseStream.Position = zwischenspeicher_laenge + Me.tbsettings(Me.sortorder(tbnr)).fields(Me.tbsettings(Me.sortorder(tbnr)).sortorder(c_feld)).inhalt(zähl)
                             Select Case Me.tbsettings(Me.sortorder(tbnr)).fields(Me.tbsettings(Me.sortorder(tbnr)).sortorder(c_feld)).typeid
-                                Case 13                                               'TYPE 13
+                                Case 13, 14                                           'TYPE 13 and 14: a length byte, as saveentry writes it
                                     bytearraylaenge = reader.ReadByte
-                                Case 14                                              'TYPE 14
                             End Select
                         End If
                         Dim word As Byte()

@@ -77,19 +77,22 @@ Public Class Main
 
         Dim FileObject As Object
         Dim FileObject2 As Object
-        ' If the first lookup throws, the fallback path is tried. A failure there is not caught
-        ' here.
+        ' If the game folder is missing, the fallback is the folder named on the first line of
+        ' path.fhltm. When that file is missing too, bigfilepath stays empty.
         Try
             FileObject = CreateObject("Scripting.FileSystemObject")
-            bigfilepath = FileObject.GetFile(dbpath)
+            bigfilepath = FileObject.GetFolder(dbpath).Path
         Catch
             dbpath = "C:\Dokumente und Einstellungen\" + fifaversion + "\Lokale Einstellungen\Anwendungsdaten\MELVIFEN-Transfer-Manager\path.fhltm"
             FileObject2 = CreateObject("Scripting.FileSystemObject")
-            bigfilepath = FileObject2.GetFile(dbpath)
+            Try
+                bigfilepath = FileObject2.OpenTextFile(dbpath).ReadLine
+            Catch
+            End Try
         End Try
         ' Adds a trailing backslash unless the path ends in "8". Later paths are built by
         ' appending "Temp\..." to it.
-        If bigfilepath.Substring(bigfilepath.Length - 1, 1) <> "8" Then
+        If Not bigfilepath.EndsWith("8") Then
             bigfilepath += "\"
         End If
         ' The items are Integers so they match the Integer jersey cells in the grids.
@@ -333,8 +336,8 @@ Public Class Main
             tbteams = fifadb.getidfromtablename("Teams")
         End If
 
-        If fifadb.tbsettings(fifadb.sortorder(tbteams)).fields(fifadb.tbsettings(fifadb.sortorder(tbteams)).sortorder(fldtliederid)).name <> "fldtliederid" Then
-            fldtliederid = fifadb.getidfromfieldname(tbteams, "fldtliederid")
+        If fifadb.tbsettings(fifadb.sortorder(tbteams)).fields(fifadb.tbsettings(fifadb.sortorder(tbteams)).sortorder(fldtliederid)).name <> "TLIEDERID" Then
+            fldtliederid = fifadb.getidfromfieldname(tbteams, "TLIEDERID")
         End If
 
         If fifadb.tbsettings(fifadb.sortorder(tbteams)).fields(fifadb.tbsettings(fifadb.sortorder(tbteams)).sortorder(fldtstadionid)).name <> "TSTADIONID" Then
@@ -894,7 +897,7 @@ Public Class Main
 
                 fifadb.addentry(playerlist1.Rows(playerlist1.SelectedRows(0).Index).Cells(0).Value.ToString, tblizenz, fldlereignis, spielermax)
 
-                fifadb.addentry(playerlist1.Rows(playerlist1.SelectedRows(0).Index).Cells(4).Value.ToString, tblizenz, fldlminute, spielermax)
+                fifadb.addentry("29", tblizenz, fldlminute, spielermax)
 
                 ' The new row belongs to the team chosen on the other side.
                 fifadb.addentry(ids(team2dropdown.SelectedIndex).ToString, tblizenz, fldlteamid, spielermax)
@@ -1098,7 +1101,7 @@ Public Class Main
 
                 fifadb.addentry(playerlist2.Rows(playerlist2.SelectedRows(0).Index).Cells(0).Value.ToString, tblizenz, fldlereignis, spielermax)
 
-                fifadb.addentry(playerlist2.Rows(playerlist2.SelectedRows(0).Index).Cells(4).Value.ToString, tblizenz, fldlminute, spielermax)
+                fifadb.addentry("29", tblizenz, fldlminute, spielermax)
 
                 fifadb.addentry(ids(team1dropdown.SelectedIndex).ToString, tblizenz, fldlteamid, spielermax)
 

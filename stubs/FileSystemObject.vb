@@ -1,15 +1,25 @@
 ''' <summary>
 ''' Stand-in for the Windows COM object Scripting.FileSystemObject, made by CreateObject. Only
-''' GetFile is called: it gives back the path of an existing file or folder, without a trailing
-''' separator, and throws when there is none, as the real one raises "file not found".
+''' GetFolder and OpenTextFile are called. GetFolder gives an existing folder, whose Path has no
+''' trailing separator, and throws when there is none, as the real one raises "path not found".
+''' OpenTextFile opens a text file for reading and throws when there is none.
 ''' </summary>
 <Runtime.InteropServices.ProgId("Scripting.FileSystemObject")>
 Public Class FileSystemObject
-    Public Function GetFile(ByVal path As String) As String
-        Dim local As String = path.Replace("\"c, IO.Path.DirectorySeparatorChar)
-        If Not IO.File.Exists(local) AndAlso Not IO.Directory.Exists(local) Then
-            Throw New IO.FileNotFoundException("File not found", path)
-        End If
-        Return path.TrimEnd("\"c, "/"c)
+    Public Function GetFolder(ByVal path As String) As FileSystemFolder
+        If Not IO.Directory.Exists(Local(path)) Then Throw New IO.DirectoryNotFoundException("Path not found: " & path)
+        Return New FileSystemFolder With {.Path = path.TrimEnd("\"c, "/"c)}
     End Function
+
+    Public Function OpenTextFile(ByVal path As String) As IO.TextReader
+        Return New IO.StringReader(IO.File.ReadAllText(Local(path)))
+    End Function
+
+    Private Shared Function Local(ByVal path As String) As String
+        Return path.Replace("\"c, IO.Path.DirectorySeparatorChar)
+    End Function
+End Class
+
+Public Class FileSystemFolder
+    Public Path As String
 End Class

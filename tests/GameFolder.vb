@@ -47,7 +47,7 @@ Public Class GameFolder
         snummer.Name = "SNUMMER" : snummer.FieldCount = 83
         names.Name = "Ldstindex1" : names.Add(0, "TNAME", 3, 16).Add(1, "TID", 13, 32)
         players.Name = "Teams" : players.FieldCount = 90
-        players.Add(77, "Stadien", 3, 16).Add(32, "fldtliederid", 3, 16).Add(49, "TSTADIONID", 3, 16).Add(41, "Tliga_ID", 3, 8).Add(89, "Ttrainer_ID", 3, 16)
+        players.Add(77, "Stadien", 3, 16).Add(32, "TLIEDERID", 3, 16).Add(49, "TSTADIONID", 3, 16).Add(41, "Tliga_ID", 3, 8).Add(89, "Ttrainer_ID", 3, 16)
         lizenz.Name = "Lizenz" : lizenz.FieldCount = 5
         lizenz.Add(0, "Lereignis", 3, 8).Add(1, "Lminute", 3, 8).Add(2, "Lspieler_ID", 3, 16).Add(3, "Lteam_ID", 3, 16).Add(4, "Laktion", 3, 16)
         teams.Name = "Spieler" : teams.FieldCount = 37
@@ -98,7 +98,7 @@ Public Class GameFolder
         For r As Integer = 0 To t.Rows.Count - 1
             For f As Integer = 0 To t.Fields.Count - 1
                 Dim fd As Field = t.Fields(f), at As Integer = r * t.RecordSize + fd.StartBit \ 8
-                If fd.TypeId = 13 Then
+                If fd.TypeId >= 13 Then
                     BitConverter.GetBytes(CInt(text.Length)).CopyTo(records, at)
                     Dim bytes() As Byte = Encoding.UTF8.GetBytes(CStr(t.Rows(r)(f)))
                     text.WriteByte(CByte(bytes.Length)) : text.Write(bytes, 0, bytes.Length)

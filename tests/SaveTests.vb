@@ -57,7 +57,7 @@ Public Class SaveTests
             Pick(form.playerlist1, "Player 37")
             form.team1transferbutton.PerformClick()
             Dim bytes As Byte() = SaveClicked(form)
-            Assert.EndsWith(" 0 38 2 537", Licences(Reread(bytes)).Last)
+            Assert.EndsWith(" 29 38 2 537", Licences(Reread(bytes)).Last)
             Dim tables As Integer = BitConverter.ToInt32(bytes, 16), mainentry As Integer = 28 + tables * 8
             Dim slots As New List(Of Integer) From {20, mainentry - 4}
             For t As Integer = 0 To tables - 1

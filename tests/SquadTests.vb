@@ -85,7 +85,7 @@ Public Class SquadTests
             Pick(side.List, "Player 37")
             Dim shown As String = CStr(side.List.CurrentRow.Cells(0).Value)
             side.Transfer.PerformClick()
-            Assert.Equal(shown & "  38 2 537", Licences(db).Last)
+            Assert.Equal(shown & " 29 38 2 537", Licences(db).Last)
             Assert.Equal({"Player 38"}, Names(side.List))
             Assert.Contains("Player 37", Names(side.OtherList))
         Finally

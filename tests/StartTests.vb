@@ -17,4 +17,25 @@ Public Class StartTests
             form.Dispose()
         End Try
     End Sub
+
+    <Fact>
+    Public Sub WithoutTheGameFolderItStartsAndOpensTheFolderThePathFileNames()
+        Dim game As New GameFolder
+        game.Write()
+        Directory.CreateDirectory(game.Local("C:\Games"))
+        Directory.Move(game.Local(GameFolder.GamePath), game.Local("C:\Games\FIFA 09"))
+        Dim form = ShowMain()
+        Assert.Equal(99, form.team1jerseynumbersdropdown.Items.Count)
+        form.Dispose()
+        Dim pathfile As String = game.Local("C:\Dokumente und Einstellungen\09\Lokale Einstellungen\Anwendungsdaten\MELVIFEN-Transfer-Manager\path.fhltm")
+        Directory.CreateDirectory(Path.GetDirectoryName(pathfile))
+        File.WriteAllText(pathfile, "C:\Games\FIFA 09" & vbCrLf)
+        form = ShowMain()
+        Try
+            Assert.Empty(Messages(Sub() form.opendbbutton.PerformClick()))
+            Assert.Equal({"Keine Anfangself", "Alpha FC", "Zeta United"}, Items(form.team1dropdown))
+        Finally
+            form.Dispose()
+        End Try
+    End Sub
 End Class
