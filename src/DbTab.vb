@@ -272,7 +272,7 @@ Public Class DbTab
                                     Dim foundindex As Boolean = False
                                     actputbytestring = ""
 
-                                    While Not (String.Compare(s, "") = 0)
+                                    While Not (String.Compare(s, "0") = 0)
                                         Dim bl2 As Integer = 0
                                         Dim bl3 As Integer = 0
                                         For bl2 = 0 To (bintreelength / 2) - 1
@@ -290,7 +290,8 @@ Public Class DbTab
                                                 Exit For
                                             End If
                                         Next
-                                        If Not foundindex Then
+                                        ' The walk ends at the root, node 0, or where no entry leads on.
+                                        If bl2 >= bintreelength / 2 Then
                                             bl2 = 0
                                         End If
                                         s = bl2.ToString

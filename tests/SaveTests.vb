@@ -75,6 +75,16 @@ Public Class SaveTests
         End Try
     End Sub
 
+    ''' <summary>A changed tree-compressed text: 'A' sits at the root, 'C' one node down.</summary>
+    <Fact>
+    Public Sub SavingANewCompressedTextEnds()
+        Dim text As New Global.SolveRio.DbColumn With {.typeid = 13, .depth = 32, .depthid = 32, .inhalt = {"AC"}, .oldcompressedstring = {""}}
+        Dim table As New Global.SolveRio.DbTab With {.tableChanged = True, .feldanzahl = 1, .inhaltanzahl = 1, .recordsize = 4, .stringlength = 1, .bintreelength = 4, .fields = {text},
+            .bintree = {New String() {"4100", "4200"}, New String() {"4300", "4400"}}, .bintreetype = {New Boolean() {True, True}, New Boolean() {True, True}}}
+        Dim saving = Threading.Tasks.Task.Run(Sub() table.save(New BinaryWriter(New MemoryStream), 0, New Global.SolveRio.Database))
+        Assert.True(saving.Wait(10000))
+    End Sub
+
     ''' <summary>CRC-32, most significant bit first, polynomial 04C11DB7, start FFFFFFFF, no final xor.</summary>
     Private Shared Function Crc(bytes As Byte(), start As Integer, count As Integer) As UInteger
         Dim c As UInteger = &HFFFFFFFFUI
