@@ -441,7 +441,7 @@ Public Class BhClass
             Kill(dateiname)
             Rename(dateiname & ".ziptmp", dateiname)
         Catch
-
+            Return False
         End Try
 
         Return True
@@ -679,7 +679,7 @@ fertig:
     Private Function getFileList(ByVal ordner As System.IO.DirectoryInfo, ByVal basisPfad As String, ByVal filelist As List(Of String)) As String()
         Try
             For Each Datei As FileInfo In ordner.GetFiles()
-                filelist.Add((Datei.DirectoryName.Replace(basisPfad, "") & "\" & Datei.Name).Substring(1).Replace(".tmp", ""))
+                filelist.Add((Datei.DirectoryName.Replace(basisPfad, "") & "\" & Datei.Name).Substring(1).Replace(".tmp", "").Replace("\", "/"))
             Next
 
             For Each eineUnterordner As DirectoryInfo In ordner.GetDirectories()

@@ -218,7 +218,7 @@ Public Class Database
                 i = 0
             End If
         Next
-        For i As Integer = 1 To Me.tabanzahl - 1
+        For i As Integer = 0 To Me.tabanzahl - 1
             For c As Integer = 1 To Me.tbsettings(Me.sortorder(i)).feldanzahl - 1
                 If (Me.tbsettings(Me.sortorder(i)).fields(Me.tbsettings(Me.sortorder(i)).sortorder(c)).key And Not Me.tbsettings(Me.sortorder(i)).fields(Me.tbsettings(Me.sortorder(i)).sortorder(c - 1)).key) Or
                     (Me.tbsettings(Me.sortorder(i)).fields(Me.tbsettings(Me.sortorder(i)).sortorder(c)).name.ToLower < Me.tbsettings(Me.sortorder(i)).fields(Me.tbsettings(Me.sortorder(i)).sortorder(c - 1)).name.ToLower And Not Me.tbsettings(Me.sortorder(i)).fields(Me.tbsettings(Me.sortorder(i)).sortorder(c - 1)).key) Then
@@ -1096,7 +1096,7 @@ Public Class Database
         Me.tbsettings(Me.sortorder(tabindex)).tableChanged = True
         If Not Me.tbsettings(Me.sortorder(tabindex)).fields(Me.tbsettings(Me.sortorder(tabindex)).sortorder(fieldindex)).rangelow = 0 Then
             Try
-                b = CInt(entry) - Me.tbsettings(Me.sortorder(tabindex)).fields(Me.tbsettings(Me.sortorder(tabindex)).sortorder(fieldindex)).rangelow
+                b = CInt(Val(entry)) - Me.tbsettings(Me.sortorder(tabindex)).fields(Me.tbsettings(Me.sortorder(tabindex)).sortorder(fieldindex)).rangelow
                 entry = b.ToString
             Catch
 

@@ -389,7 +389,7 @@ Partial Class Main
         Me.DataGridViewTextBoxColumn1.FillWeight = 30.81599!
         Me.DataGridViewTextBoxColumn1.HeaderText = "Nr."
         Me.DataGridViewTextBoxColumn1.Name = "DataGridViewTextBoxColumn1"
-        Me.DataGridViewTextBoxColumn1.Visible = False
+        Me.DataGridViewTextBoxColumn1.Visible = True
         '
         'DataGridViewTextBoxColumn2
         '
@@ -413,6 +413,7 @@ Partial Class Main
         '
         Me.DataGridViewTextBoxColumn5.HeaderText = "positionid"
         Me.DataGridViewTextBoxColumn5.Name = "DataGridViewTextBoxColumn5"
+        Me.DataGridViewTextBoxColumn5.Visible = False
         '
         'DataGridViewTextBoxColumn6
         '

@@ -1491,14 +1491,14 @@ Public Class Main
                 Next
 
                 ' Runs 7 - counter times when counter is at most 6, and not at all when it is 7 or
-                ' more. Each pass turns every remaining 29 row of the team into 28. For example,
-                ' counter = 3 gives passes k = 3..6, and the first pass already converts them all.
+                ' more. Each pass turns the team's first remaining 29 row into 28, so the team
+                ' ends with seven rows at 28 while it has 29 rows to give.
                 For k As Integer = counter To 6
                     For index2 As Integer = 0 To fifadb.tbsettings(fifadb.sortorder(tblizenz)).inhaltanzahl - 1
                         If fifadb.getelement(tblizenz, fldlteamid, index2) = ids(index) Then
                             If CInt(fifadb.getelement(tblizenz, fldlminute, index2)) = 29 Then
                                 fifadb.addentry(28, tblizenz, fldlminute, index2)
-
+                                Exit For
                             End If
 
                         End If
