@@ -19,13 +19,3 @@ Public Class DbColumn
     Public oldcompressedstring() As String
     Public oldcompressedstringbits() As String
 End Class
-
-''' <summary>
-''' Text that is not tree-compressed is stored as its UTF-8 bytes.
-''' </summary>
-Public Module DbText
-    <System.Runtime.CompilerServices.Extension()>
-    Public Function GLT(text As String) As Byte()
-        Return System.Text.Encoding.UTF8.GetBytes(text)
-    End Function
-End Module

@@ -335,7 +335,7 @@ Public Class DbTab
                         w.BaseStream.Position = compressedStringBasePosition + compressedStringOffset
                         Dim stringPositionPosition As Long = w.BaseStream.Position
                         w.Write(CType(println.Length / 2, Byte)) 'Direkt stringlänge schreiben
-                        w.Write(fields(m).inhalt(inhaltsnummer).GLT)
+                        w.Write(fields(m).inhalt(inhaltsnummer).ToCharArray)
                         Dim writtenStringLength As Integer = w.BaseStream.Position - stringPositionPosition
                         stringVarCounter += 1
                         w.BaseStream.Position = StringPointerPosition
