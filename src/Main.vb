@@ -33,7 +33,7 @@ Public Class Main
     Private fldlspielerid As Integer = 2
     Private fldlteamid As Integer = 3
     Private fldlaktion As Integer = 4
-    Private fldldstindex1 As Integer = 13
+    Private tbldstindex1 As Integer = 13
 
     Private fldtname As Integer = 0
     Private fldtid As Integer = 1
@@ -44,15 +44,15 @@ Public Class Main
     Private fldttrainerid As Integer = 89
     Private fldtligaid As Integer = 41
 
-    Private tbstadien As Integer = 77
-    Private fldstadiennummer As Integer = 4
+    Private fldtstadien As Integer = 77
+    Private tbstadiennummer As Integer = 4
     Private fldstadionname As Integer = 10
     Private fldstadionsitz As Integer = 59
     Private fldstadioneinweihung As Integer = 79
     Private fldstadionkapazität As Integer = 82
     Private fldstadionauslastung As Integer = 60
 
-    Private tbtrainer As Integer = 75
+    Private fldtrainer As Integer = 75
     Private fldtrid As Integer = 71
     Private fldtrnachname As Integer = 38
     Private fldtramplua As Integer = 14
@@ -320,16 +320,16 @@ Public Class Main
             fldlaktion = fifadb.getidfromfieldname(tblizenz, "Laktion")
         End If
 
-        If fifadb.tbsettings(fifadb.sortorder(fldldstindex1)).name <> "Ldstindex1" Then
-            fldldstindex1 = fifadb.getidfromtablename("Ldstindex1")
+        If fifadb.tbsettings(fifadb.sortorder(tbldstindex1)).name <> "Ldstindex1" Then
+            tbldstindex1 = fifadb.getidfromtablename("Ldstindex1")
         End If
 
-        If fifadb.tbsettings(fifadb.sortorder(fldldstindex1)).fields(fifadb.tbsettings(fifadb.sortorder(fldldstindex1)).sortorder(fldtname)).name <> "TNAME" Then
-            fldtname = fifadb.getidfromfieldname(fldldstindex1, "TNAME")
+        If fifadb.tbsettings(fifadb.sortorder(tbldstindex1)).fields(fifadb.tbsettings(fifadb.sortorder(tbldstindex1)).sortorder(fldtname)).name <> "TNAME" Then
+            fldtname = fifadb.getidfromfieldname(tbldstindex1, "TNAME")
         End If
 
-        If fifadb.tbsettings(fifadb.sortorder(fldldstindex1)).fields(fifadb.tbsettings(fifadb.sortorder(fldldstindex1)).sortorder(fldtid)).name <> "TID" Then
-            fldtid = fifadb.getidfromfieldname(fldldstindex1, "TID")
+        If fifadb.tbsettings(fifadb.sortorder(tbldstindex1)).fields(fifadb.tbsettings(fifadb.sortorder(tbldstindex1)).sortorder(fldtid)).name <> "TID" Then
+            fldtid = fifadb.getidfromfieldname(tbldstindex1, "TID")
         End If
 
         If fifadb.tbsettings(fifadb.sortorder(tbteams)).name <> "Teams" Then
@@ -348,68 +348,68 @@ Public Class Main
             fldtligaid = fifadb.getidfromfieldname(tbteams, "Tliga_ID")
         End If
 
-        If fifadb.tbsettings(fifadb.sortorder(tbteams)).fields(fifadb.tbsettings(fifadb.sortorder(tbteams)).sortorder(tbstadien)).name <> "Stadien" Then
-            tbstadien = fifadb.getidfromfieldname(tbteams, "Stadien")
+        If fifadb.tbsettings(fifadb.sortorder(tbteams)).fields(fifadb.tbsettings(fifadb.sortorder(tbteams)).sortorder(fldtstadien)).name <> "Stadien" Then
+            fldtstadien = fifadb.getidfromfieldname(tbteams, "Stadien")
         End If
 
         If fifadb.tbsettings(fifadb.sortorder(tbteams)).fields(fifadb.tbsettings(fifadb.sortorder(tbteams)).sortorder(fldttrainerid)).name <> "Ttrainer_ID" Then
             fldttrainerid = fifadb.getidfromfieldname(tbteams, "Ttrainer_ID")
         End If
 
-        If fifadb.tbsettings(fifadb.sortorder(fldstadiennummer)).name <> "SNUMMER" Then
-            fldstadiennummer = fifadb.getidfromtablename("SNUMMER")
+        If fifadb.tbsettings(fifadb.sortorder(tbstadiennummer)).name <> "SNUMMER" Then
+            tbstadiennummer = fifadb.getidfromtablename("SNUMMER")
         End If
 
-        If fifadb.tbsettings(fifadb.sortorder(fldstadiennummer)).fields(fifadb.tbsettings(fifadb.sortorder(fldstadiennummer)).sortorder(fldstadionname)).name <> "SNAME" Then
-            fldstadionname = fifadb.getidfromfieldname(fldstadiennummer, "SNAME")
+        If fifadb.tbsettings(fifadb.sortorder(tbstadiennummer)).fields(fifadb.tbsettings(fifadb.sortorder(tbstadiennummer)).sortorder(fldstadionname)).name <> "SNAME" Then
+            fldstadionname = fifadb.getidfromfieldname(tbstadiennummer, "SNAME")
         End If
 
-        If fifadb.tbsettings(fifadb.sortorder(fldstadiennummer)).fields(fifadb.tbsettings(fifadb.sortorder(fldstadiennummer)).sortorder(fldstadionsitz)).name <> "SSITZ" Then
-            fldstadionsitz = fifadb.getidfromfieldname(fldstadiennummer, "SSITZ")
+        If fifadb.tbsettings(fifadb.sortorder(tbstadiennummer)).fields(fifadb.tbsettings(fifadb.sortorder(tbstadiennummer)).sortorder(fldstadionsitz)).name <> "SSITZ" Then
+            fldstadionsitz = fifadb.getidfromfieldname(tbstadiennummer, "SSITZ")
         End If
 
-        If fifadb.tbsettings(fifadb.sortorder(fldstadiennummer)).fields(fifadb.tbsettings(fifadb.sortorder(fldstadiennummer)).sortorder(fldstadioneinweihung)).name <> "SEINWEIHUNG" Then
-            fldstadioneinweihung = fifadb.getidfromfieldname(fldstadiennummer, "SEINWEIHUNG")
+        If fifadb.tbsettings(fifadb.sortorder(tbstadiennummer)).fields(fifadb.tbsettings(fifadb.sortorder(tbstadiennummer)).sortorder(fldstadioneinweihung)).name <> "SEINWEIHUNG" Then
+            fldstadioneinweihung = fifadb.getidfromfieldname(tbstadiennummer, "SEINWEIHUNG")
         End If
 
-        If fifadb.tbsettings(fifadb.sortorder(fldstadiennummer)).fields(fifadb.tbsettings(fifadb.sortorder(fldstadiennummer)).sortorder(fldstadionkapazität)).name <> "SKAPAZITAET" Then
-            fldstadionkapazität = fifadb.getidfromfieldname(fldstadiennummer, "SKAPAZITAET")
+        If fifadb.tbsettings(fifadb.sortorder(tbstadiennummer)).fields(fifadb.tbsettings(fifadb.sortorder(tbstadiennummer)).sortorder(fldstadionkapazität)).name <> "SKAPAZITAET" Then
+            fldstadionkapazität = fifadb.getidfromfieldname(tbstadiennummer, "SKAPAZITAET")
         End If
 
-        If fifadb.tbsettings(fifadb.sortorder(fldstadiennummer)).fields(fifadb.tbsettings(fifadb.sortorder(fldstadiennummer)).sortorder(fldstadionauslastung)).name <> "SAUSLASTUNG" Then
-            fldstadionauslastung = fifadb.getidfromfieldname(fldstadiennummer, "SAUSLASTUNG")
+        If fifadb.tbsettings(fifadb.sortorder(tbstadiennummer)).fields(fifadb.tbsettings(fifadb.sortorder(tbstadiennummer)).sortorder(fldstadionauslastung)).name <> "SAUSLASTUNG" Then
+            fldstadionauslastung = fifadb.getidfromfieldname(tbstadiennummer, "SAUSLASTUNG")
         End If
 
-        If fifadb.tbsettings(fifadb.sortorder(fldstadiennummer)).fields(fifadb.tbsettings(fifadb.sortorder(fldstadiennummer)).sortorder(tbtrainer)).name <> "Trainer" Then
-            tbtrainer = fifadb.getidfromfieldname(fldstadiennummer, "Trainer")
+        If fifadb.tbsettings(fifadb.sortorder(tbstadiennummer)).fields(fifadb.tbsettings(fifadb.sortorder(tbstadiennummer)).sortorder(fldtrainer)).name <> "Trainer" Then
+            fldtrainer = fifadb.getidfromfieldname(tbstadiennummer, "Trainer")
         End If
 
-        If fifadb.tbsettings(fifadb.sortorder(fldstadiennummer)).fields(fifadb.tbsettings(fifadb.sortorder(fldstadiennummer)).sortorder(fldtrid)).name <> "ID" Then
-            fldtrid = fifadb.getidfromfieldname(fldstadiennummer, "ID")
+        If fifadb.tbsettings(fifadb.sortorder(tbstadiennummer)).fields(fifadb.tbsettings(fifadb.sortorder(tbstadiennummer)).sortorder(fldtrid)).name <> "ID" Then
+            fldtrid = fifadb.getidfromfieldname(tbstadiennummer, "ID")
         End If
 
-        If fifadb.tbsettings(fifadb.sortorder(fldstadiennummer)).fields(fifadb.tbsettings(fifadb.sortorder(fldstadiennummer)).sortorder(fldtrnachname)).name <> "TRNACHNAME" Then
-            fldtrnachname = fifadb.getidfromfieldname(fldstadiennummer, "TRNACHNAME")
+        If fifadb.tbsettings(fifadb.sortorder(tbstadiennummer)).fields(fifadb.tbsettings(fifadb.sortorder(tbstadiennummer)).sortorder(fldtrnachname)).name <> "TRNACHNAME" Then
+            fldtrnachname = fifadb.getidfromfieldname(tbstadiennummer, "TRNACHNAME")
         End If
 
-        If fifadb.tbsettings(fifadb.sortorder(fldstadiennummer)).fields(fifadb.tbsettings(fifadb.sortorder(fldstadiennummer)).sortorder(fldtramplua)).name <> "TRAMPLUA" Then
-            fldtramplua = fifadb.getidfromfieldname(fldstadiennummer, "TRAMPLUA")
+        If fifadb.tbsettings(fifadb.sortorder(tbstadiennummer)).fields(fifadb.tbsettings(fifadb.sortorder(tbstadiennummer)).sortorder(fldtramplua)).name <> "TRAMPLUA" Then
+            fldtramplua = fifadb.getidfromfieldname(tbstadiennummer, "TRAMPLUA")
         End If
 
-        If fifadb.tbsettings(fifadb.sortorder(fldstadiennummer)).fields(fifadb.tbsettings(fifadb.sortorder(fldstadiennummer)).sortorder(fldtrakt1taktik)).name <> "TRAKT1TAKTIK" Then
-            fldtrakt1taktik = fifadb.getidfromfieldname(fldstadiennummer, "TRAKT1TAKTIK")
+        If fifadb.tbsettings(fifadb.sortorder(tbstadiennummer)).fields(fifadb.tbsettings(fifadb.sortorder(tbstadiennummer)).sortorder(fldtrakt1taktik)).name <> "TRAKT1TAKTIK" Then
+            fldtrakt1taktik = fifadb.getidfromfieldname(tbstadiennummer, "TRAKT1TAKTIK")
         End If
 
-        If fifadb.tbsettings(fifadb.sortorder(fldstadiennummer)).fields(fifadb.tbsettings(fifadb.sortorder(fldstadiennummer)).sortorder(fldtrampla1v1)).name <> "TRAMPLA1V1" Then
-            fldtrampla1v1 = fifadb.getidfromfieldname(fldstadiennummer, "TRAMPLA1V1")
+        If fifadb.tbsettings(fifadb.sortorder(tbstadiennummer)).fields(fifadb.tbsettings(fifadb.sortorder(tbstadiennummer)).sortorder(fldtrampla1v1)).name <> "TRAMPLA1V1" Then
+            fldtrampla1v1 = fifadb.getidfromfieldname(tbstadiennummer, "TRAMPLA1V1")
         End If
 
-        If fifadb.tbsettings(fifadb.sortorder(fldstadiennummer)).fields(fifadb.tbsettings(fifadb.sortorder(fldstadiennummer)).sortorder(fldtrakt2taktik)).name <> "TRAKT2TAKTIK" Then
-            fldtrakt2taktik = fifadb.getidfromfieldname(fldstadiennummer, "TRAKT2TAKTIK")
+        If fifadb.tbsettings(fifadb.sortorder(tbstadiennummer)).fields(fifadb.tbsettings(fifadb.sortorder(tbstadiennummer)).sortorder(fldtrakt2taktik)).name <> "TRAKT2TAKTIK" Then
+            fldtrakt2taktik = fifadb.getidfromfieldname(tbstadiennummer, "TRAKT2TAKTIK")
         End If
 
-        If fifadb.tbsettings(fifadb.sortorder(fldstadiennummer)).fields(fifadb.tbsettings(fifadb.sortorder(fldstadiennummer)).sortorder(fldtrakt3taktik)).name <> "TRAKT3TAKTIK" Then
-            fldtrakt3taktik = fifadb.getidfromfieldname(fldstadiennummer, "TRAKT3TAKTIK")
+        If fifadb.tbsettings(fifadb.sortorder(tbstadiennummer)).fields(fifadb.tbsettings(fifadb.sortorder(tbstadiennummer)).sortorder(fldtrakt3taktik)).name <> "TRAKT3TAKTIK" Then
+            fldtrakt3taktik = fifadb.getidfromfieldname(tbstadiennummer, "TRAKT3TAKTIK")
         End If
     End Sub
 #End Region
@@ -498,7 +498,7 @@ Public Class Main
 #Region "List1"
     ''' <summary>
     ''' Lists one team's players. It takes every Lizenz row whose Lteam_ID matches the selected
-    ''' team. Each row is joined to the Teams row whose tbstadien value equals the row's Laktion,
+    ''' team. Each row is joined to the Teams row whose fldtstadien value equals the row's Laktion,
     ''' for the name parts and position.
     ''' </summary>
     Private Sub emptylist(ByVal playerlist As DataGridView, ByVal teamdropdown As ComboBox)
@@ -528,7 +528,7 @@ Public Class Main
             temp4 = ""
             If fifadb.getelement(tblizenz, fldlteamid, index) = ids(teamdropdown.SelectedIndex) Then
                 For index2 As Integer = 0 To fifadb.tbsettings(fifadb.sortorder(tbteams)).inhaltanzahl - 1
-                    If fifadb.getelement(tblizenz, fldlaktion, index) = fifadb.getelement(tbteams, tbstadien, index2) Then
+                    If fifadb.getelement(tblizenz, fldlaktion, index) = fifadb.getelement(tbteams, fldtstadien, index2) Then
                         firstname = fifadb.getelement(tbteams, fldtliederid, index2)
                         familyname = fifadb.getelement(tbteams, fldtstadionid, index2)
                         temp3 = fifadb.getelement(tbteams, fldttrainerid, index2)
@@ -547,16 +547,16 @@ Public Class Main
                 Next
 
                 found = 0
-                ' The name parts are keys into fldldstindex1, and the text shown is its fldtid
+                ' The name parts are keys into tbldstindex1, and the text shown is its fldtid
                 ' value. The scan stops once two matches are counted.
-                For index2 As Integer = 0 To fifadb.tbsettings(fifadb.sortorder(fldldstindex1)).inhaltanzahl - 1
-                    If fifadb.getelement(fldldstindex1, fldtname, index2) = firstname Then
-                        temp = fifadb.getelement(fldldstindex1, fldtid, index2)
+                For index2 As Integer = 0 To fifadb.tbsettings(fifadb.sortorder(tbldstindex1)).inhaltanzahl - 1
+                    If fifadb.getelement(tbldstindex1, fldtname, index2) = firstname Then
+                        temp = fifadb.getelement(tbldstindex1, fldtid, index2)
                         found += 1S
                     End If
 
-                    If fifadb.getelement(fldldstindex1, fldtname, index2) = familyname Then
-                        temp2 = fifadb.getelement(fldldstindex1, fldtid, index2)
+                    If fifadb.getelement(tbldstindex1, fldtname, index2) = familyname Then
+                        temp2 = fifadb.getelement(tbldstindex1, fldtid, index2)
                         found += 1S
                     End If
                     If found > 1 Then
@@ -606,7 +606,7 @@ Public Class Main
     End Sub
 
     ''' <summary>
-    ''' Lists the free-agent pool: every Teams row whose tbstadien value is not the Laktion of any
+    ''' Lists the free-agent pool: every Teams row whose fldtstadien value is not the Laktion of any
     ''' Lizenz row.
     ''' </summary>
     Private Sub Emptylist2(ByVal playerlist As DataGridView, ByVal teamdropdown As ComboBox)
@@ -644,7 +644,7 @@ Public Class Main
             familyname = ""
             vome = ""
             temp4 = ""
-            trikotnr = fifadb.getelement(tbteams, tbstadien, index)
+            trikotnr = fifadb.getelement(tbteams, fldtstadien, index)
             trikotnumbertrue = True
             For i As Integer = 0 To fifadb.tbsettings(fifadb.sortorder(tblizenz)).inhaltanzahl - 1
                 If counter1(i) = trikotnr Then
@@ -664,14 +664,14 @@ Public Class Main
                     End If
                 End If
                 found = 0
-                For index2 As Integer = 0 To fifadb.tbsettings(fifadb.sortorder(fldldstindex1)).inhaltanzahl - 1
-                    If fifadb.getelement(fldldstindex1, fldtname, index2) = temp Then
-                        firstname = fifadb.getelement(fldldstindex1, fldtid, index2)
+                For index2 As Integer = 0 To fifadb.tbsettings(fifadb.sortorder(tbldstindex1)).inhaltanzahl - 1
+                    If fifadb.getelement(tbldstindex1, fldtname, index2) = temp Then
+                        firstname = fifadb.getelement(tbldstindex1, fldtid, index2)
                         found += 1S
                     End If
 
-                    If fifadb.getelement(fldldstindex1, fldtname, index2) = temp2 Then
-                        familyname = fifadb.getelement(fldldstindex1, fldtid, index2)
+                    If fifadb.getelement(tbldstindex1, fldtname, index2) = temp2 Then
+                        familyname = fifadb.getelement(tbldstindex1, fldtid, index2)
                         found += 1S
                     End If
                     If found > 1 Then
@@ -1398,7 +1398,7 @@ Public Class Main
 #End Region
 
     ''' <summary>
-    ''' Rebuilds each team's Lminute values from that team's row in the fldstadiennummer table. The
+    ''' Rebuilds each team's Lminute values from that team's row in the tbstadiennummer table. The
     ''' eleven values read into temp are the targets. A player row below 28 that equals a target
     ''' keeps its value, and the target is struck out with -1. A row below 28 with no match is set
     ''' to 29. Remaining targets then go to a 29 row, or failing that a 28 row. Last, 29 rows may be
@@ -1410,24 +1410,24 @@ Public Class Main
         For index As Integer = 1 To ids.Length - 1
             ' g is the row whose fldstadionsitz equals this team's id; all eleven reads below use
             ' it.
-            Dim g As Integer = fifadb.getindexfromentry(fldstadiennummer, fldstadionsitz, ids(index))
+            Dim g As Integer = fifadb.getindexfromentry(tbstadiennummer, fldstadionsitz, ids(index))
 
             ' Only slots 0 to 10 are filled and compared; temp(11) stays 0 and is never read.
             Dim temp(11) As Integer
             ' A failure for one team, such as a non-numeric value in CInt, skips the rest of that
             ' team and moves on. Writes already made for that team stay in the database.
             Try
-                temp(0) = CInt(fifadb.getelement(fldstadiennummer, fldstadioneinweihung, g))
-                temp(1) = CInt(fifadb.getelement(fldstadiennummer, fldstadionkapazität, g))
-                temp(2) = CInt(fifadb.getelement(fldstadiennummer, fldstadionauslastung, g))
-                temp(3) = CInt(fifadb.getelement(fldstadiennummer, tbtrainer, g))
-                temp(4) = CInt(fifadb.getelement(fldstadiennummer, fldtrid, g))
-                temp(5) = CInt(fifadb.getelement(fldstadiennummer, fldtrnachname, g))
-                temp(6) = CInt(fifadb.getelement(fldstadiennummer, fldtramplua, g))
-                temp(7) = CInt(fifadb.getelement(fldstadiennummer, fldtrakt1taktik, g))
-                temp(8) = CInt(fifadb.getelement(fldstadiennummer, fldtrampla1v1, g))
-                temp(9) = CInt(fifadb.getelement(fldstadiennummer, fldtrakt2taktik, g))
-                temp(10) = CInt(fifadb.getelement(fldstadiennummer, fldtrakt3taktik, g))
+                temp(0) = CInt(fifadb.getelement(tbstadiennummer, fldstadioneinweihung, g))
+                temp(1) = CInt(fifadb.getelement(tbstadiennummer, fldstadionkapazität, g))
+                temp(2) = CInt(fifadb.getelement(tbstadiennummer, fldstadionauslastung, g))
+                temp(3) = CInt(fifadb.getelement(tbstadiennummer, fldtrainer, g))
+                temp(4) = CInt(fifadb.getelement(tbstadiennummer, fldtrid, g))
+                temp(5) = CInt(fifadb.getelement(tbstadiennummer, fldtrnachname, g))
+                temp(6) = CInt(fifadb.getelement(tbstadiennummer, fldtramplua, g))
+                temp(7) = CInt(fifadb.getelement(tbstadiennummer, fldtrakt1taktik, g))
+                temp(8) = CInt(fifadb.getelement(tbstadiennummer, fldtrampla1v1, g))
+                temp(9) = CInt(fifadb.getelement(tbstadiennummer, fldtrakt2taktik, g))
+                temp(10) = CInt(fifadb.getelement(tbstadiennummer, fldtrakt3taktik, g))
 
                 Dim counter As Integer = 0
                 For index2 As Integer = 0 To fifadb.tbsettings(fifadb.sortorder(tblizenz)).inhaltanzahl - 1
