@@ -94,10 +94,6 @@ Public Class BhClass
             Dim Datein As System.IO.FileInfo() = DiBhordner.GetFiles
             For Each SuchDatei As FileInfo In Datein
                 If Regex.IsMatch(SuchDatei.Name, ".bh([~]*)$") Then
-                    Try
-                    Catch
-
-                    End Try
                     saveAsBh(bigTempOrdner & "\" & SuchDatei.Name, True, blacklist)
                 End If
             Next
@@ -119,10 +115,6 @@ Public Class BhClass
             Dim Datein As System.IO.FileInfo() = DiBhordner.GetFiles
             For Each SuchDatei As FileInfo In Datein
                 If Regex.IsMatch(SuchDatei.Name, ".bh([~]*)$") Then
-                    Try
-                    Catch
-
-                    End Try
                     saveAsBh(bigTempOrdner & "\" & SuchDatei.Name, True, blacklist)
                 End If
             Next
@@ -189,11 +181,7 @@ Public Class BhClass
     End Function
 
     Function decompressFile(ByVal fileName As String) As Boolean
-        Dim returnb As Boolean
-
-        returnb = decompressChunkzip(fileName)
-
-        Return returnb
+        Return decompressChunkzip(fileName)
     End Function
 
 #End Region
@@ -323,11 +311,9 @@ Public Class BhClass
         End If
 
 
-        Dim neudatei As String = bhPfad
-
-        If Not Dir(neudatei) = "" Then Kill(neudatei)
+        If Not Dir(bhPfad) = "" Then Kill(bhPfad)
         'Die Datei erstellen
-        Dim dateiStream As New FileStream(neudatei, FileMode.Create, FileAccess.ReadWrite)
+        Dim dateiStream As New FileStream(bhPfad, FileMode.Create, FileAccess.ReadWrite)
         Dim schreiber As New BinaryWriter(dateiStream)
         Application.DoEvents()
 
@@ -579,9 +565,8 @@ fehler:
                     Dim zielDatei As String = bigTempOrdner & "\" & dateiname.Replace("/", "\")
                     If Not liegtImOrdner(bigTempOrdner, zielDatei) Then GoTo fertig
                     If Not Dir(zielDatei) = "" Then Kill(zielDatei)
-                    Dim Datei1 As String = zielDatei
-                    If Datei1.IndexOf("\") <> -1 Then
-                        Dim wegerstellen As String = Datei1.Substring(0, Datei1.LastIndexOf("\"))
+                    If zielDatei.IndexOf("\") <> -1 Then
+                        Dim wegerstellen As String = zielDatei.Substring(0, zielDatei.LastIndexOf("\"))
                         If Not Directory.Exists(wegerstellen) Then Directory.CreateDirectory(wegerstellen)
                     End If
 

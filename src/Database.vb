@@ -480,14 +480,12 @@ Public Class Database
                                         Me.tbsettings(Me.sortorder(a)).bintree(binaryzähler)(0) = fifadb(IntToHex((Me.tbsettings(Me.sortorder(a)).bintreestart + e) / 8)).PadLeft(8, "0").Substring(4, 4)
                                         Me.tbsettings(Me.sortorder(a)).bintree(binaryzähler)(1) = fifadb(IntToHex((Me.tbsettings(Me.sortorder(a)).bintreestart + e) / 8)).PadLeft(8, "0").Substring(0, 4)
                                         If Not Me.tbsettings(Me.sortorder(a)).bintree(binaryzähler)(0).Substring(0, 2) = "0x" Then
-                                            Me.tbsettings(Me.sortorder(a)).bintree(binaryzähler)(0) = Me.tbsettings(Me.sortorder(a)).bintree(binaryzähler)(0)
                                             Me.tbsettings(Me.sortorder(a)).bintreetype(binaryzähler)(0) = True
                                         Else
                                             Me.tbsettings(Me.sortorder(a)).bintree(binaryzähler)(0) = HexToInt(Me.tbsettings(Me.sortorder(a)).bintree(binaryzähler)(0)).ToString
                                             Me.tbsettings(Me.sortorder(a)).bintreetype(binaryzähler)(0) = False
                                         End If
                                         If Not Me.tbsettings(Me.sortorder(a)).bintree(binaryzähler)(1).Substring(0, 2) = "0x" Then
-                                            Me.tbsettings(Me.sortorder(a)).bintree(binaryzähler)(1) = Me.tbsettings(Me.sortorder(a)).bintree(binaryzähler)(1)
                                             Me.tbsettings(Me.sortorder(a)).bintreetype(binaryzähler)(1) = True
                                         Else
                                             Me.tbsettings(Me.sortorder(a)).bintree(binaryzähler)(1) = HexToInt(Me.tbsettings(Me.sortorder(a)).bintree(binaryzähler)(1)).ToString
@@ -631,12 +629,7 @@ Public Class Database
             d = CInt(x) + Me.tbsettings(Me.sortorder(TabIndex)).fields(Me.tbsettings(Me.sortorder(TabIndex)).sortorder(fieldindex)).rangelow
             x = d.ToString
         End If
-        Select Case Me.tbsettings(Me.sortorder(TabIndex)).fields(Me.tbsettings(Me.sortorder(TabIndex)).sortorder(fieldindex)).typeid
-            Case 0, 13, 14
-                a = x.ToString
-            Case Else
-                a = x.ToString
-        End Select
+        a = x.ToString
         Return a
 
     End Function
@@ -746,7 +739,6 @@ Public Class Database
                         Case 0
                             reader.BaseStream.Position = erwartungsphase1 + entryoffsetstart
                             Dim stringbyte As Integer = Math.Floor(Me.tbsettings(Me.sortorder(tbnr)).fields(Me.tbsettings(Me.sortorder(tbnr)).sortorder(feldnr)).depthid / 8)
-                            Dim text As String = ""
                             Dim data() As Byte = reader.ReadBytes(stringbyte)
                             Dim checklauf As Integer = 0
                             For checklauf = 0 To stringbyte - 1
@@ -777,21 +769,18 @@ Public Class Database
                 End If
                 ReDim Me.tbsettings(Me.sortorder(tbnr)).bintree(Me.tbsettings(Me.sortorder(tbnr)).bintreelength)
                 ReDim Me.tbsettings(Me.sortorder(tbnr)).bintreetype(Me.tbsettings(Me.sortorder(tbnr)).bintreelength)
-                Dim c1 As Integer = Me.tbsettings(Me.sortorder(tbnr)).bintreelength / 2
                 For bintreepos As Double = 0 To Me.tbsettings(Me.sortorder(tbnr)).bintreelength / 2 - 1
                     ReDim Me.tbsettings(Me.sortorder(tbnr)).bintree(bintreepos)(2)
                     ReDim Me.tbsettings(Me.sortorder(tbnr)).bintreetype(bintreepos)(2)
                     Me.tbsettings(Me.sortorder(tbnr)).bintree(bintreepos)(0) = IntToHex(reader.ReadUInt16).PadLeft(4, "0")
                     Me.tbsettings(Me.sortorder(tbnr)).bintree(bintreepos)(1) = IntToHex(reader.ReadUInt16).PadLeft(4, "0")
                     If Not Me.tbsettings(Me.sortorder(tbnr)).bintree(bintreepos)(0).Substring(0, 2) = "0x" Then
-                        Me.tbsettings(Me.sortorder(tbnr)).bintree(bintreepos)(0) = Me.tbsettings(Me.sortorder(tbnr)).bintree(bintreepos)(0)
                         Me.tbsettings(Me.sortorder(tbnr)).bintreetype(bintreepos)(0) = True
                     Else
                         Me.tbsettings(Me.sortorder(tbnr)).bintree(bintreepos)(0) = HexToInt(Me.tbsettings(Me.sortorder(tbnr)).bintree(bintreepos)(0))
                         Me.tbsettings(Me.sortorder(tbnr)).bintreetype(bintreepos)(0) = False
                     End If
                     If Not Me.tbsettings(Me.sortorder(tbnr)).bintree(bintreepos)(1).Substring(0, 2) = "0x" Then
-                        Me.tbsettings(Me.sortorder(tbnr)).bintree(bintreepos)(1) = Me.tbsettings(Me.sortorder(tbnr)).bintree(bintreepos)(1)
                         Me.tbsettings(Me.sortorder(tbnr)).bintreetype(bintreepos)(1) = True
                     Else
                         Me.tbsettings(Me.sortorder(tbnr)).bintree(bintreepos)(1) = HexToInt(Me.tbsettings(Me.sortorder(tbnr)).bintree(bintreepos)(1))
@@ -856,7 +845,6 @@ Public Class Database
 
             Me.tbsettings(Me.sortorder(tbnr)).crcentryoffset = reader.BaseStream.Position
             reader.ReadUInt32()
-            Dim savepos As Long = reader.BaseStream.Position
             Dim nexttabtablestartpositionzähler As Long
             Try
                 reader.BaseStream.Position = tabnamenposition
@@ -999,7 +987,7 @@ Public Class Database
     End Sub
 
     Public Sub writefifadbfromstructure()
-        Dim z, f, x As Integer
+        Dim z, f As Integer
         Dim tabstartadrlength As Long
         If Not Dir(Me.filename) = "" Then Kill(Me.filename)
         Dim fs As New System.IO.FileStream(Me.filename, IO.FileMode.Create, IO.FileAccess.ReadWrite)
@@ -1044,7 +1032,7 @@ Public Class Database
         End If
         Dim fs As New System.IO.FileStream(filename, IO.FileMode.Open, IO.FileAccess.ReadWrite, IO.FileShare.None)
         WriteCrc(fs, 0, schreibadresse_tab)
-        addlength = CInt(schreibadresse_tab) + 4
+        addlength = schreibadresse_tab + 4
         x = tabstartadr - addlength
         WriteCrc(fs, addlength, x)
         For i As Integer = 0 To Me.tabanzahl - 1
@@ -1064,12 +1052,11 @@ Public Class Database
 
         fs.Seek(offset, IO.SeekOrigin.Begin)
         fs.Read(crc32bytes, 0, count)
-        Dim orgcrcbytes() As Byte = crc32bytes
 
         Dim crc32int1 As Integer = -1
-        For j As UInt32 = 0 To orgcrcbytes.Length - 1
+        For j As UInt32 = 0 To crc32bytes.Length - 1
             Dim i As Integer = 7
-            crc32int1 = crc32int1 Xor (CInt(orgcrcbytes(j)) << 24)
+            crc32int1 = crc32int1 Xor (CInt(crc32bytes(j)) << 24)
             Do
                 If crc32int1 >= 0 Then
                     crc32int1 <<= 1
@@ -1080,16 +1067,15 @@ Public Class Database
                 i -= 1
             Loop While i >= 0
         Next
-        Dim crc32int1b As Integer = crc32int1
 
         ' Write the crc32 bytes back into the FileStream
         Dim crcbytes As Byte() = New Byte(3) {}
         Dim j2 As Integer = 0
         For j2 = 0 To 3
-            crcbytes(j2) = CByte((crc32int1b >> (8 * j2)) And &HFF)
+            crcbytes(j2) = CByte((crc32int1 >> (8 * j2)) And &HFF)
         Next
         fs.Write(crcbytes, 0, 4)
-        Return crc32int1b
+        Return crc32int1
     End Function
     Public Sub addentry(ByVal entry As Object, ByVal tabindex As Integer, ByVal fieldindex As Integer, ByVal entryindex As Integer)
         Dim b As Integer

@@ -169,7 +169,6 @@ Public Class DbTab
     ''' offset. Returns the advanced string offset and leaves the stream at the record's end.
     ''' </summary>
     Public Function saveentry(w As System.IO.BinaryWriter, compressedStringBasePosition As Long, compressedStringOffset As Integer, inhaltsnummer As Integer) As Integer
-        Dim returnCompressedStringOffset As Integer
         Dim crccounter As Integer = 0
         Dim stringVarCounter As Integer = 0
 
@@ -301,8 +300,6 @@ Public Class DbTab
                                     End While
                                     putstring = putstring & actputbytestring
                                 Next
-
-                                Dim actwritebyte As String = ""
                             Else
                                 putstring = fields(m).oldcompressedstringbits(inhaltsnummer)
                             End If
@@ -347,7 +344,6 @@ Public Class DbTab
         ' Fields may be written in any order, so the stream is moved to the record end explicitly.
         w.BaseStream.Position = dbEntryEndPosition
 
-        returnCompressedStringOffset = compressedStringOffset
-        Return returnCompressedStringOffset
+        Return compressedStringOffset
     End Function
 End Class

@@ -576,7 +576,7 @@ Public Class Main
                     contenttextList(counter)(1) += " " + temp
                 End If
 
-                contenttextList(counter)(2) = temp4.ToString
+                contenttextList(counter)(2) = temp4
                 contenttextList(counter)(3) = fifadb.getelement(tblizenz, fldlspielerid, index).ToString
                 contenttextList(counter)(4) = fifadb.getelement(tblizenz, fldlminute, index).ToString
                 contenttextList(counter)(5) = fifadb.getelement(tblizenz, fldlaktion, index).ToString
@@ -689,7 +689,7 @@ Public Class Main
                 If firstname <> "" Then
                     contenttextList(counter)(1) += " " + firstname
                 End If
-                contenttextList(counter)(2) = temp4.ToString
+                contenttextList(counter)(2) = temp4
                 ' A free agent has no Lizenz row, so slot 3 holds no player key and slot 4 is empty.
                 contenttextList(counter)(3) = ""
                 contenttextList(counter)(4) = ""
@@ -1302,7 +1302,6 @@ Public Class Main
         Dim bigfilename As String = "database.bf"
         ' Strips ".bf", giving Export\database, the same path opendatabase checks.
         Dim bigfilelocation As String = tempdirtext + "Export\" + bigfilename.Replace(".bf", "")
-        Dim ordnerexistent As Boolean = True
         Dim bigname As String = "data"
 
         RemoveWriteProtection(tempdirtext + "Big\" + bigname + ".big")
@@ -1333,7 +1332,6 @@ Public Class Main
             bighasher.exportFileFromBig(tempdirtext + "Big\data.big", "Game-Conig-fifa09.dat", True)
             Rename(bighasher.fifapfad + "\bigfilestmp\Game-Conig-fifa09.dat", tempdirtext + "Export\Game-Conig-fifa09.dat")
         End If
-        ordnerexistent = True
     End Sub
 #Region "Download"
 
