@@ -606,7 +606,7 @@ fertig:
         End Try
     End Function
 
-#Region "Prim2.1 helper"
+#Region "Helper"
     Private Function swapInt32(ByVal wert As Integer) As Integer
         Dim ergebnis As Integer = wert And &HFF
         For index As Integer = 0 To 2
